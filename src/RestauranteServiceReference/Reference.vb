@@ -97,6 +97,16 @@ Namespace RestauranteServiceReference
         End Sub
     End Class
     
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.ServiceContractAttribute()>  _
+    Public Interface IRestauranteService
+        
+        <System.ServiceModel.OperationContractAttribute(AsyncPattern:=true)>  _
+        Function BeginGetRestaurantes(ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        
+        Function EndGetRestaurantes(ByVal result As System.IAsyncResult) As System.Collections.ObjectModel.ObservableCollection(Of Restaurante)
+    End Interface
+    
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
     Public Class GetRestaurantesCompletedEventArgs
@@ -120,6 +130,36 @@ Namespace RestauranteServiceReference
                 Return CType(Me.results(0),System.Collections.ObjectModel.ObservableCollection(Of Restaurante))
             End Get
         End Property
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
+    Public Class RestauranteServiceClient
+        Inherits System.ServiceModel.ClientBase(Of IRestauranteService)
+        
+        Public Event GetRestaurantesCompleted As System.EventHandler(Of GetRestaurantesCompletedEventArgs)
+        
+        ' The endpoint address is read from ServiceReferences.ClientConfig, beside this assembly.
+        Public Sub New()
+            MyBase.New(New System.ServiceModel.BasicHttpBinding(), New System.ServiceModel.EndpointAddress(XDocument.Load(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(RestauranteServiceClient).Assembly.Location), "ServiceReferences.ClientConfig"))...<endpoint>.@address))
+        End Sub
+        
+        Private Function OnBeginGetRestaurantes(ByVal inValues() As Object, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+            Return Me.Channel.BeginGetRestaurantes(callback, asyncState)
+        End Function
+        
+        Private Function OnEndGetRestaurantes(ByVal result As System.IAsyncResult) As Object()
+            Return New Object() {Me.Channel.EndGetRestaurantes(result)}
+        End Function
+        
+        Private Sub OnGetRestaurantesCompleted(ByVal state As Object)
+            Dim e As InvokeAsyncCompletedEventArgs = CType(state,InvokeAsyncCompletedEventArgs)
+            RaiseEvent GetRestaurantesCompleted(Me, New GetRestaurantesCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
+        End Sub
+        
+        Public Sub GetRestaurantesAsync()
+            Me.InvokeAsync(AddressOf Me.OnBeginGetRestaurantes, Nothing, AddressOf Me.OnEndGetRestaurantes, AddressOf Me.OnGetRestaurantesCompleted, Nothing)
+        End Sub
     End Class
     
 End Namespace
