@@ -14,4 +14,21 @@ Public Class AppTests
         Assert.EndsWith("Nome: " & vbLf & "Local: " & vbLf & "País: " & vbLf & "Preço: " & vbLf, page)
     End Sub
 
+    <Fact>
+    Public Sub ListsRestaurantesAndShowsTheChosenOne()
+        Dim data = Path.GetTempFileName()
+        File.WriteAllLines(data, {"Cantina do Mar;Lisboa;Portugal;32.5", "Sakura;Tóquio;Japão;48"})
+        Dim service = RestauranteService.Start(data)
+        Try
+            Dim pages = Run("2" & vbLf & "1" & vbLf & "0")
+            Assert.StartsWith("  1. Cantina do Mar" & vbLf & "  2. Sakura" & vbLf & "Nome: " & vbLf, pages(0))
+            Assert.Contains("* 2. Sakura" & vbLf & "Nome: Sakura" & vbLf & "Local: Tóquio" & vbLf & "País: Japão" & vbLf & "Preço: 48", pages(1))
+            Assert.Contains("* 1. Cantina do Mar" & vbLf & "  2. Sakura" & vbLf & "Nome: Cantina do Mar" & vbLf & "Local: Lisboa" & vbLf & "País: Portugal" & vbLf & "Preço: 32.5", pages(2))
+            Assert.EndsWith("  2. Sakura" & vbLf & "Nome: " & vbLf & "Local: " & vbLf & "País: " & vbLf & "Preço: " & vbLf, pages(3))
+        Finally
+            service.Close()
+            File.Delete(data)
+        End Try
+    End Sub
+
 End Class
