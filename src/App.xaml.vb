@@ -42,10 +42,9 @@ Partial Public Class App
         ' unhandled exception.
         Try
             Dim errorMsg As String = e.ExceptionObject.Message + e.ExceptionObject.StackTrace
-            ' Double quotes and CRLF pairs would break the JavaScript string literal built below,
-            ' so they become single quotes and "\n". Lone CR or LF characters are left as they
-            ' are.
-            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(vbCrLf, "\n")
+            ' Double quotes and line breaks (CRLF, LF, CR) would break the JavaScript string literal
+            ' built below, so they become single quotes and "\n".
+            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(vbCrLf, "\n").Replace(vbLf, "\n").Replace(vbCr, "\n")
 
             System.Windows.Browser.HtmlPage.Window.Eval("throw new Error(""Unhandled Error in Silverlight Application " + errorMsg + """);")
         Catch

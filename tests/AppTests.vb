@@ -10,7 +10,10 @@ Public Class AppTests
     <Fact>
     Public Sub StartsWithoutServiceAndReportsTheFailedCall()
         Dim page = Run("")(0)
-        Assert.StartsWith("throw new Error(""Unhandled Error in Silverlight Application ", page)
+        Dim report = page.Split(vbLf)(0)
+        Assert.StartsWith("throw new Error(""Unhandled Error in Silverlight Application ", report)
+        Assert.EndsWith(""");", report)
+        Assert.DoesNotContain("""", report.Substring(17, report.Length - 20))
         Assert.EndsWith("Nome: " & vbLf & "Local: " & vbLf & "País: " & vbLf & "Preço: " & vbLf, page)
     End Sub
 
