@@ -36,7 +36,7 @@ Partial Public Class MainPage
 
     Private Sub RestauranteComboBox_SelectionChanged(ByVal sender As Object, ByVal e As SelectionChangedEventArgs)
         Dim selectedRestaurante As Restaurante = TryCast(
-            (TryCast(sender, ComboBox)).SelectedItem,
+            TryCast(sender, ComboBox).SelectedItem,
             Restaurante
         )
         ' With no selection, or an item that is not a Restaurante, this is Nothing and the detail
